@@ -82,6 +82,90 @@ Public Class frmDOC
         objCon.Close()
     End Sub
 
+    Private Sub btnFind_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        If cboDB.Text = "" Then
+            MsgBox("データベースを選択してください。", MsgBoxStyle.Information, "検索")
+            cboDB.Focus()
+            Exit Sub
+        End If
+        If chkList.CheckedItems.Count = 0 Then
+            MsgBox("テーブルを選択してください。", MsgBoxStyle.Information, "検索")
+            chkList.Focus()
+            Exit Sub
+        End If
+
+        Me.Cursor = Cursors.WaitCursor
+
+        Dim objSQL As SqlClient.SqlCommand
+        Dim objCon As SqlClient.SqlConnection
+        Dim objReader As SqlClient.SqlDataReader
+        Dim objWord As New Word.Application
+        Dim objDoc As Word.Document = objWord.Documents.Add
+        Dim objRange As Word.Range
+        Dim objTable As Word.Table
+        Dim strTable As String
+
+        Dim strSQL As String = ""
+        strSQL &= "select o.name TBL,c.name FLD,t.name TYP,"
+        strSQL &= " (CASE t.name "
+        strSQL &= " WHEN 'nvarchar' THEN c.length / 2 "
+        strSQL &= " WHEN 'nchar' THEN  c.length / 2 "
+        strSQL &= " WHEN 'ntext' THEN  c.length / 2 "
+        strSQL &= " ELSE c.length END ) FLDSIZE"
+        strSQL &= " from sysobjects o"
+        strSQL &= " left join syscolumns c on c.id = o.id"
+        strSQL &= " inner join systypes t on c.xtype = t.xusertype"
+        strSQL &= " where o.id = object_id(@TableName) and OBJECTPROPERTY(o.id, N'IsUserTable') = 1"
+
+        objCon = New SqlClient.SqlConnection
+        objSQL = New SqlClient.SqlCommand
+        objCon.ConnectionString = DB.ConnectionString(, , , , cboDB.Text)
+        '// 接続を開く
+        objCon.Open()
+        With objSQL
+            .CommandText = strSQL
+            .CommandType = CommandType.Text
+            .Connection = objCon
+            .Parameters.Add("@TableName", SqlDbType.NVarChar)
+        End With
+
+        lblName.Visible = True
+        ProgressBar.Visible = True
+        ProgressBar.Value = 0
+        ProgressBar.Maximum = chkList.CheckedItems.Count * ProgressBar.Step
+        For Each strTable In chkList.CheckedItems
+            lblName.Text = strTable
+            lblName.Refresh()
+            '// テーブル名と、フィールドごとに一行の表
+            objDoc.Content.InsertAfter(strTable & vbCr)
+            objRange = objDoc.Content
+            objRange.Collapse(Word.WdCollapseDirection.wdCollapseEnd)
+            objTable = objDoc.Tables.Add(objRange, 1, 3)
+            objTable.Cell(1, 1).Range.Text = "フィールド名"
+            objTable.Cell(1, 2).Range.Text = "フィールドタイプ"
+            objTable.Cell(1, 3).Range.Text = "フィールドサイズ"
+            ' Bracket-quoted as frmTABLE passes it, so object_id resolves any name.
+            objSQL.Parameters("@TableName").Value = "[" & strTable.Replace("]", "]]") & "]"
+            objReader = objSQL.ExecuteReader
+            While objReader.Read
+                objTable.Rows.Add()
+                objTable.Cell(objTable.Rows.Count, 1).Range.Text = GetDbNull(objReader("FLD"), "", "", True)
+                objTable.Cell(objTable.Rows.Count, 2).Range.Text = GetDbNull(objReader("TYP"), "", "", True)
+                objTable.Cell(objTable.Rows.Count, 3).Range.Text = GetDbNull(objReader("FLDSIZE"), "", "", True)
+            End While
+            objReader.Close()
+            ProgressBar.PerformStep()
+        Next
+        objCon.Close()
+        lblName.Visible = False
+        ProgressBar.Visible = False
+
+        objWord.Visible = True
+        Call SaveSetting("SQLTool", "接続", "最終デバイス", CStr(cboDB.SelectedItem))
+
+        Me.Cursor = Cursors.Default
+    End Sub
+
     Private Sub btnAllSelect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAllSelect.Click
         Dim i As Integer
         For i = 0 To chkList.Items.Count - 1

@@ -86,7 +86,7 @@ Partial Public Class frmLOGIN
 
         Dim ary1(0) As Byte
         ary1(0) = 2
-        Me.Sock.Send(ary1, 1, System.Net.IPAddress.Broadcast.ToString, 1434)
+        Me.Sock.Send(ary1, 1, GetSetting("SQLTool", "接続", "サーバー検索先", System.Net.IPAddress.Broadcast.ToString), 1434)
 
         With UDP
             .SQLCombo = Me.cboSQLServer

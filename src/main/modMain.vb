@@ -6,6 +6,10 @@ Namespace main
 Public Module modMain
     Public DB As New データベース
 
+    Public Sub Main()
+        Application.Run(New frmMain)
+    End Sub
+
     ''' <summary>
     ''' Returns objDef for DBNull. With no format, strings are trimmed when blnTrim is set and other
     ''' values pass through unchanged; otherwise the value is formatted with strFMT.
