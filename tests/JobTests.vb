@@ -9,70 +9,54 @@ Public Class JobTests
         Return form
     End Function
 
+    ' Fills template on a new form of type T for the database テスト and what choose picks; the
+    ' result goes to the clipboard, and the next form restores the template and the combos kept.
+    Private Shared Function Filled(Of T As {Form, New})(ByVal template As String, ByVal choose As Action(Of T), ParamArray kept As String()) As String()
+        Dim result As String
+        Dim chosen As Object()
+        Using form = Opened(Of T)()
+            DirectCast(form.Controls("cboDB"), ComboBox).SelectedItem = "テスト"
+            choose(form)
+            form.Controls("txtFmt").Text = template
+            Assert.Empty(Forms.Messages(AddressOf DirectCast(form.Controls("btnFind"), Button).PerformClick))
+            result = form.Controls("txtCopy").Text
+            Assert.Equal(result, Clipboard.GetText())
+            chosen = kept.Select(Function(name) DirectCast(form.Controls(name), ComboBox).SelectedItem).ToArray()
+        End Using
+        Using form = Opened(Of T)()
+            Assert.Equal(template, form.Controls("txtFmt").Text)
+            Assert.Equal(chosen, kept.Select(Function(name) DirectCast(form.Controls(name), ComboBox).SelectedItem).ToArray())
+        End Using
+        Return Forms.Lines(result)
+    End Function
+
     <Fact>
     Public Sub FieldSearchFillsTheTemplateForEachUserTableWithTheField()
-        Using form = Opened(Of frmField)()
-            form.cboDB.SelectedItem = "テスト"
-            form.txtFld.Text = "ID"
-            form.txtFmt.Text = "{TABLE}.{FIELD} {TYPE}{CHARSIZE()}"
-            Assert.Empty(Forms.Messages(AddressOf form.btnFind.PerformClick))
-            Assert.Equal({"売上 [明細].ID int", "社員.ID int"}, Forms.Lines(form.txtCopy.Text).OrderBy(Function(line) line).ToArray())
-            Assert.Equal(form.txtCopy.Text, Clipboard.GetText())
-        End Using
+        Dim lines = Filled(Of frmField)("{TABLE}.{FIELD} {TYPE}{CHARSIZE()}", Sub(form) form.txtFld.Text = "ID", "cboDB")
+        Assert.Equal({"売上 [明細].ID int", "社員.ID int"}, lines.OrderBy(Function(line) line).ToArray())
         Assert.Equal("{TABLE}.{FIELD} {TYPE}{CHARSIZE()}", GetSetting("SQLTool", "接続", "フィールド検索"))
-        Using form = Opened(Of frmField)()
-            Assert.Equal("{TABLE}.{FIELD} {TYPE}{CHARSIZE()}", form.txtFmt.Text)
-            Assert.Equal("テスト", form.cboDB.SelectedItem)
-        End Using
     End Sub
 
     <Fact>
     Public Sub TableColumnsFillTheTemplateOncePerColumn()
-        Using form = Opened(Of frmTABLE)()
-            form.cboDB.SelectedItem = "テスト"
-            form.cboTABLE.SelectedItem = "社員"
-            form.txtFmt.Text = "{TABLE}{TAB}{FIELD} {TYPE}{CHARSIZE} {SIZE}"
-            Assert.Empty(Forms.Messages(AddressOf form.btnFind.PerformClick))
-            Assert.Equal("社員" & vbTab & "ID int 4" & vbCrLf & "社員" & vbTab & "氏名 nvarchar(50) 50" & vbCrLf & "社員" & vbTab & "部署 varchar(20) 20" & vbCrLf, form.txtCopy.Text)
-            Assert.Equal(form.txtCopy.Text, Clipboard.GetText())
-        End Using
-        Using form = Opened(Of frmTABLE)()
-            Assert.Equal("{TABLE}{TAB}{FIELD} {TYPE}{CHARSIZE} {SIZE}", form.txtFmt.Text)
-            Assert.Equal({"テスト", "社員"}, {form.cboDB.SelectedItem, form.cboTABLE.SelectedItem})
-        End Using
+        Dim lines = Filled(Of frmTABLE)("{TABLE}{TAB}{FIELD} {TYPE}{CHARSIZE} {SIZE}", Sub(form) form.cboTABLE.SelectedItem = "社員", "cboDB", "cboTABLE")
+        Assert.Equal({"社員" & vbTab & "ID int 4", "社員" & vbTab & "氏名 nvarchar(50) 50", "社員" & vbTab & "部署 varchar(20) 20"}, lines)
     End Sub
 
     <Fact>
     Public Sub ProcedureParametersFillTheTemplateOncePerParameter()
-        Using form = Opened(Of frmSP)()
-            form.cboDB.SelectedItem = "テスト"
-            form.cboTABLE.SelectedItem = "社員検索"
-            form.txtFmt.Text = "{SP} {FIELD} {TYPE}{CHARSIZE()}"
-            Assert.Empty(Forms.Messages(AddressOf form.btnFind.PerformClick))
-            Assert.Equal({"社員検索 @部署 varchar(20)", "社員検索 @件数 int"}, Forms.Lines(form.txtCopy.Text))
-            Assert.Equal(form.txtCopy.Text, Clipboard.GetText())
-        End Using
-        Using form = Opened(Of frmSP)()
-            Assert.Equal("{SP} {FIELD} {TYPE}{CHARSIZE()}", form.txtFmt.Text)
-            Assert.Equal("テスト", form.cboDB.SelectedItem)
-        End Using
+        Dim lines = Filled(Of frmSP)("{SP} {FIELD} {TYPE}{CHARSIZE()}", Sub(form) form.cboTABLE.SelectedItem = "社員検索", "cboDB")
+        Assert.Equal({"社員検索 @部署 varchar(20)", "社員検索 @件数 int"}, lines)
     End Sub
 
     <Fact>
     Public Sub ViewColumnsFillTheTemplateOncePerColumn()
-        Using form = Opened(Of frmVIEW)()
-            form.cboDB.SelectedItem = "テスト"
-            Assert.Equal({"社員一覧"}, form.cboTABLE.Items.Cast(Of String).ToArray())
-            form.cboTABLE.SelectedItem = "社員一覧"
-            form.txtFmt.Text = "{VIEW} {FIELD} {TYPE}{CHARSIZE()} {SIZE}"
-            Assert.Empty(Forms.Messages(AddressOf form.btnFind.PerformClick))
-            Assert.Equal({"社員一覧 ID int 4", "社員一覧 氏名 nvarchar(50) 50", "社員一覧 部署名 nchar(10) 10"}, Forms.Lines(form.txtCopy.Text))
-            Assert.Equal(form.txtCopy.Text, Clipboard.GetText())
-        End Using
-        Using form = Opened(Of frmVIEW)()
-            Assert.Equal("{VIEW} {FIELD} {TYPE}{CHARSIZE()} {SIZE}", form.txtFmt.Text)
-            Assert.Equal("テスト", form.cboDB.SelectedItem)
-        End Using
+        Dim lines = Filled(Of frmVIEW)("{VIEW} {FIELD} {TYPE}{CHARSIZE()} {SIZE}",
+                                      Sub(form)
+                                          Assert.Equal({"社員一覧"}, form.cboTABLE.Items.Cast(Of String).ToArray())
+                                          form.cboTABLE.SelectedItem = "社員一覧"
+                                      End Sub, "cboDB")
+        Assert.Equal({"社員一覧 ID int 4", "社員一覧 氏名 nvarchar(50) 50", "社員一覧 部署名 nchar(10) 10"}, lines)
     End Sub
 
     <Fact>

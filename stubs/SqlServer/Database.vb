@@ -43,15 +43,29 @@ Public Class Database
         Return "file:" & System.Uri.EscapeDataString(name) & "?mode=memory&cache=shared"
     End Function
 
+    Private Function Command(sql As String, values As Object()) As SqliteCommand
+        Command = Connection.CreateCommand()
+        Command.CommandText = sql
+        For i = 0 To values.Length - 1
+            Command.Parameters.AddWithValue("@p" & i, values(i))
+        Next
+    End Function
+
     Public Sub Run(sql As String, ParamArray values As Object())
-        Using command = Connection.CreateCommand()
-            command.CommandText = sql
-            For i = 0 To values.Length - 1
-                command.Parameters.AddWithValue("@p" & i, values(i))
-            Next
-            command.ExecuteNonQuery()
+        Using query = Command(sql, values)
+            query.ExecuteNonQuery()
         End Using
     End Sub
+
+    ' The first two columns of each row, as text.
+    Private Function Pairs(sql As String, ParamArray values As Object()) As List(Of String())
+        Pairs = New List(Of String())
+        Using query = Command(sql, values), reader = query.ExecuteReader()
+            While reader.Read()
+                Pairs.Add({reader.GetString(0), reader.GetString(1)})
+            End While
+        End Using
+    End Function
 
     ' Makes another database's tables reachable as [name].table from this one.
     Public Sub Attach(other As Database)
@@ -67,29 +81,11 @@ Public Class Database
 
     ' Rebuilds sysobjects and syscolumns from the tables, views and procedures that exist now.
     Public Sub Refresh()
-        Dim objects As New List(Of String())
-        Using command = Connection.CreateCommand()
-            command.CommandText = "select name, type from sqlite_master where type in ('table', 'view') and name not like 'sqlite%'"
-            Using reader = command.ExecuteReader()
-                While reader.Read()
-                    objects.Add({reader.GetString(0), reader.GetString(1)})
-                End While
-            End Using
-        End Using
+        Dim objects = Pairs("select name, type from sqlite_master where type in ('table', 'view') and name not like 'sqlite%'")
         Run("delete from sysobjects; delete from syscolumns")
         Kinds.Clear()
         For Each item In objects
-            Dim columns As New List(Of String())
-            Using command = Connection.CreateCommand()
-                command.CommandText = "select name, type from pragma_table_info(@p0)"
-                command.Parameters.AddWithValue("@p0", item(0))
-                Using reader = command.ExecuteReader()
-                    While reader.Read()
-                        columns.Add({reader.GetString(0), reader.GetString(1)})
-                    End While
-                End Using
-            End Using
-            AddObject(item(0), If(SystemTables.Contains(item(0)), "S", If(item(1) = "table", "U", "V")), columns)
+            AddObject(item(0), If(SystemTables.Contains(item(0)), "S", If(item(1) = "table", "U", "V")), Pairs("select name, type from pragma_table_info(@p0)", item(0)))
         Next
         For Each procedure In Procedures
             AddObject(procedure.Key, "P", procedure.Value)
@@ -114,8 +110,8 @@ Public Class Database
     ' SQL Server 2000 does not have.
     Private Shared Function ColumnType(declaration As String) As Integer()
         Dim m = Regex.Match(declaration, "^\s*\[?(\w+)\]?\s*(?:\(\s*(\d+)\s*(?:,\s*\d+\s*)?\))?")
-        Dim entry = BuiltInTypes.FirstOrDefault(Function(t) t.StartsWith(m.Groups(1).Value.ToLowerInvariant() & " "))
-        If Not m.Success OrElse entry Is Nothing Then Return Nothing
+        Dim entry = BuiltInTypes.FirstOrDefault(Function(t) m.Success AndAlso t.StartsWith(m.Groups(1).Value.ToLowerInvariant() & " "))
+        If entry Is Nothing Then Return Nothing
         Dim parts = entry.Split(" "c)
         Dim length = CInt(parts(2))
         Dim size = If(m.Groups(2).Success, CInt(m.Groups(2).Value), 0)
