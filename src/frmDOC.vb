@@ -99,8 +99,8 @@ Public Class frmDOC
         Dim objSQL As SqlClient.SqlCommand
         Dim objCon As SqlClient.SqlConnection
         Dim objReader As SqlClient.SqlDataReader
-        Dim objWord As New Word.Application
-        Dim objDoc As Word.Document = objWord.Documents.Add
+        Dim objWord As Word.Application
+        Dim objDoc As Word.Document
         Dim objRange As Word.Range
         Dim objTable As Word.Table
         Dim strTable As String
@@ -128,6 +128,8 @@ Public Class frmDOC
             .Connection = objCon
             .Parameters.Add("@TableName", SqlDbType.NVarChar)
         End With
+        objWord = New Word.Application
+        objDoc = objWord.Documents.Add
 
         lblName.Visible = True
         ProgressBar.Visible = True
