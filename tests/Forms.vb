@@ -46,16 +46,21 @@ Public Module Forms
         Return shown
     End Function
 
+    ' Fills 接続 for SQL Server 認証 as sa and clicks 接続; returns the message boxes shown.
+    Public Function Connect(ByVal login As frmLOGIN, ByVal server As String, ByVal pass As String) As List(Of String)
+        login.cboSQLServer.Text = server
+        login.optSQL認証.Checked = True
+        login.txtユーザー.Text = "sa"
+        login.txtパスワード.Text = pass
+        Return Messages(AddressOf login.btnConnect.PerformClick)
+    End Function
+
     ' Connects through 接続 with SQL Server 認証, as the program's other forms expect.
     Public Sub LogIn()
         Prepare()
         Using login As New frmLOGIN
             login.Show()
-            login.cboSQLServer.Text = "(localhost)"
-            login.optSQL認証.Checked = True
-            login.txtユーザー.Text = "sa"
-            login.txtパスワード.Text = Password
-            Assert.Empty(Messages(AddressOf login.btnConnect.PerformClick))
+            Assert.Empty(Connect(login, "(localhost)", Password))
         End Using
     End Sub
 

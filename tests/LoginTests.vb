@@ -20,11 +20,7 @@ Public Class LoginTests
     <Fact>
     Public Sub ConnectsWithSqlServerLoginAndSavesIt()
         Using login = Shown()
-            login.cboSQLServer.Text = "localhost"
-            login.optSQL認証.Checked = True
-            login.txtユーザー.Text = "sa"
-            login.txtパスワード.Text = Forms.Password
-            Assert.Empty(Forms.Messages(AddressOf login.btnConnect.PerformClick))
+            Assert.Empty(Forms.Connect(login, "localhost", Forms.Password))
             Assert.True(login.IsDisposed)
         End Using
         Assert.Equal("localhost", GetSetting("SQLTool", "接続", "SQLServer"))
@@ -48,11 +44,7 @@ Public Class LoginTests
     <Fact>
     Public Sub WrongPasswordShowsConnectionErrorAndStays()
         Using login = Shown()
-            login.cboSQLServer.Text = "(localhost)"
-            login.optSQL認証.Checked = True
-            login.txtユーザー.Text = "sa"
-            login.txtパスワード.Text = "wrong"
-            Assert.StartsWith("接続エラー:Login failed for user 'sa'.", Assert.Single(Forms.Messages(AddressOf login.btnConnect.PerformClick)))
+            Assert.StartsWith("接続エラー:Login failed for user 'sa'.", Assert.Single(Forms.Connect(login, "(localhost)", "wrong")))
             Assert.True(login.Visible)
         End Using
         Assert.NotEqual("wrong", GetSetting("SQLTool", "接続", "パスワード"))
