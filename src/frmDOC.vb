@@ -67,19 +67,24 @@ Public Class frmDOC
         objSQL = New SqlClient.SqlCommand
         objCon.ConnectionString = DB.ConnectionString(, , , , cboDB.Text)
         '// 接続を開く
-        objCon.Open()
-        With objSQL
-            .CommandText = strSQL
-            .CommandType = CommandType.Text
-            .Connection = objCon
-            objReader = objSQL.ExecuteReader
-        End With
-        '//
-        While objReader.Read
-            chkList.Items.Add(GetDbNull(objReader("name"), "", "", True))
-        End While
-        objReader.Close()
-        objCon.Close()
+        Try
+            objCon.Open()
+            With objSQL
+                .CommandText = strSQL
+                .CommandType = CommandType.Text
+                .Connection = objCon
+                objReader = objSQL.ExecuteReader
+            End With
+            '//
+            While objReader.Read
+                chkList.Items.Add(GetDbNull(objReader("name"), "", "", True))
+            End While
+            objReader.Close()
+            objCon.Close()
+        Catch appError As Exception
+            MsgBox(appError.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, "接続エラー")
+            If objCon.State <> ConnectionState.Closed Then objCon.Close()
+        End Try
     End Sub
 
     Private Sub btnFind_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -115,50 +120,59 @@ Public Class frmDOC
         strSQL &= " from sysobjects o"
         strSQL &= " left join syscolumns c on c.id = o.id"
         strSQL &= " inner join systypes t on c.xtype = t.xusertype"
-        strSQL &= " where o.id = object_id(@TableName) and OBJECTPROPERTY(o.id, N'IsUserTable') = 1"
+        strSQL &= " where o.name = @TableName and OBJECTPROPERTY(o.id, N'IsUserTable') = 1"
 
         objCon = New SqlClient.SqlConnection
         objSQL = New SqlClient.SqlCommand
         objCon.ConnectionString = DB.ConnectionString(, , , , cboDB.Text)
         '// 接続を開く
-        objCon.Open()
-        With objSQL
-            .CommandText = strSQL
-            .CommandType = CommandType.Text
-            .Connection = objCon
-            .Parameters.Add("@TableName", SqlDbType.NVarChar)
-        End With
-        objWord = New Word.Application
-        objDoc = objWord.Documents.Add
+        Try
+            objCon.Open()
+            With objSQL
+                .CommandText = strSQL
+                .CommandType = CommandType.Text
+                .Connection = objCon
+                .Parameters.Add("@TableName", SqlDbType.NVarChar)
+            End With
+            objWord = New Word.Application
+            objDoc = objWord.Documents.Add
 
-        lblName.Visible = True
-        ProgressBar.Visible = True
-        ProgressBar.Value = 0
-        ProgressBar.Maximum = chkList.CheckedItems.Count * ProgressBar.Step
-        For Each strTable In chkList.CheckedItems
-            lblName.Text = strTable
-            lblName.Refresh()
-            '// テーブル名と、フィールドごとに一行の表
-            objDoc.Content.InsertAfter(strTable & vbCr)
-            objRange = objDoc.Content
-            objRange.Collapse(Word.WdCollapseDirection.wdCollapseEnd)
-            objTable = objDoc.Tables.Add(objRange, 1, 3)
-            objTable.Cell(1, 1).Range.Text = "フィールド名"
-            objTable.Cell(1, 2).Range.Text = "フィールドタイプ"
-            objTable.Cell(1, 3).Range.Text = "フィールドサイズ"
-            ' Bracket-quoted as frmTABLE passes it, so object_id resolves any name.
-            objSQL.Parameters("@TableName").Value = "[" & strTable.Replace("]", "]]") & "]"
-            objReader = objSQL.ExecuteReader
-            While objReader.Read
-                objTable.Rows.Add()
-                objTable.Cell(objTable.Rows.Count, 1).Range.Text = GetDbNull(objReader("FLD"), "", "", True)
-                objTable.Cell(objTable.Rows.Count, 2).Range.Text = GetDbNull(objReader("TYP"), "", "", True)
-                objTable.Cell(objTable.Rows.Count, 3).Range.Text = GetDbNull(objReader("FLDSIZE"), "", "", True)
-            End While
-            objReader.Close()
-            ProgressBar.PerformStep()
-        Next
-        objCon.Close()
+            lblName.Visible = True
+            ProgressBar.Visible = True
+            ProgressBar.Value = 0
+            ProgressBar.Maximum = chkList.CheckedItems.Count * ProgressBar.Step
+            For Each strTable In chkList.CheckedItems
+                lblName.Text = strTable
+                lblName.Refresh()
+                '// テーブル名と、フィールドごとに一行の表
+                objDoc.Content.InsertAfter(strTable & vbCr)
+                objRange = objDoc.Content
+                objRange.Collapse(Word.WdCollapseDirection.wdCollapseEnd)
+                objTable = objDoc.Tables.Add(objRange, 1, 3)
+                objTable.Cell(1, 1).Range.Text = "フィールド名"
+                objTable.Cell(1, 2).Range.Text = "フィールドタイプ"
+                objTable.Cell(1, 3).Range.Text = "フィールドサイズ"
+                ' Matched as listed, whatever its owner, as in frmTABLE.
+                objSQL.Parameters("@TableName").Value = strTable
+                objReader = objSQL.ExecuteReader
+                While objReader.Read
+                    objTable.Rows.Add()
+                    objTable.Cell(objTable.Rows.Count, 1).Range.Text = GetDbNull(objReader("FLD"), "", "", True)
+                    objTable.Cell(objTable.Rows.Count, 2).Range.Text = GetDbNull(objReader("TYP"), "", "", True)
+                    objTable.Cell(objTable.Rows.Count, 3).Range.Text = GetDbNull(objReader("FLDSIZE"), "", "", True)
+                End While
+                objReader.Close()
+                ProgressBar.PerformStep()
+            Next
+            objCon.Close()
+        Catch appError As Exception
+            MsgBox(appError.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, "接続エラー")
+            If objCon.State <> ConnectionState.Closed Then objCon.Close()
+            lblName.Visible = False
+            ProgressBar.Visible = False
+            Me.Cursor = Cursors.Default
+            Exit Sub
+        End Try
         lblName.Visible = False
         ProgressBar.Visible = False
 

@@ -41,28 +41,35 @@ Public Class frmField
         Dim Cmd As New SqlCommand
         Cn.ConnectionString = DB.ConnectionString("", データベース.認証.none, "", "", cboDB.Text)
 
-        Cn.Open()
-        With Cmd
-            .CommandText = SQL
-            .CommandType = CommandType.Text
-            .Connection = Cn
-            ' Passed as a parameter; 128 is the length of a SQL Server sysname.
-            .Parameters.Add("@FLD", SqlDbType.NVarChar, 128).Value = txtFld.Text
-            objReader = .ExecuteReader
-            With objReader
-                Do While .Read
-                    ' The template is filled once per matching table, each result ending in CRLF;
-                    ' no match gives an empty result.
-                    strBuf += 置換(txtFmt.Text, _
-                                GetDbNull(.Item("TBL"), "", "", True), _
-                                GetDbNull(.Item("FLD"), "", "", True), _
-                                GetDbNull(.Item("TYP"), "", "", True), _
-                                GetDbNull(.Item("FLDSIZE"), "", "", True)) + vbCrLf
-                Loop
-                .Close()
+        Try
+            Cn.Open()
+            With Cmd
+                .CommandText = SQL
+                .CommandType = CommandType.Text
+                .Connection = Cn
+                ' Passed as a parameter; 128 is the length of a SQL Server sysname.
+                .Parameters.Add("@FLD", SqlDbType.NVarChar, 128).Value = txtFld.Text
+                objReader = .ExecuteReader
+                With objReader
+                    Do While .Read
+                        ' The template is filled once per matching table, each result ending in CRLF;
+                        ' no match gives an empty result.
+                        strBuf += 置換(txtFmt.Text, _
+                                    GetDbNull(.Item("TBL"), "", "", True), _
+                                    GetDbNull(.Item("FLD"), "", "", True), _
+                                    GetDbNull(.Item("TYP"), "", "", True), _
+                                    GetDbNull(.Item("FLDSIZE"), "", "", True)) + vbCrLf
+                    Loop
+                    .Close()
+                End With
+                Cn.Close()
             End With
-            Cn.Close()
-        End With
+        Catch appError As Exception
+            MsgBox(appError.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, "接続エラー")
+            If Cn.State <> ConnectionState.Closed Then Cn.Close()
+            Me.Cursor = Cursors.Default
+            Exit Sub
+        End Try
         txtCopy.Text = strBuf
         ' True keeps the text on the clipboard after the tool exits.
         Clipboard.SetDataObject(strBuf, True)

@@ -62,7 +62,8 @@ Partial Public Class frmLOGIN
                 Call SaveSetting("SQLTool", "接続", "SQLServer", .cboSQLServer.Text)
                 Call SaveSetting("SQLTool", "接続", "認証", 認証)
                 Call SaveSetting("SQLTool", "接続", "ユーザー", .txtユーザー.Text)
-                Call SaveSetting("SQLTool", "接続", "パスワード", .txtパスワード.Text)
+                ' The password is kept encrypted for this Windows user (DPAPI); データベース.New reads it back.
+                Call SaveSetting("SQLTool", "接続", "パスワード", Convert.ToBase64String(Security.Cryptography.ProtectedData.Protect(Encoding.UTF8.GetBytes(.txtパスワード.Text), Nothing, Security.Cryptography.DataProtectionScope.CurrentUser)))
 
                 Me.Close()
 
@@ -140,14 +141,15 @@ Partial Public Class frmLOGIN
             Dim SvrName As String
             Dim rcvEP As System.Net.IPEndPoint
 
-            Me.SQLCombo.Items.Clear()
-            Me.SQLCombo.Items.Add("(localhost)")
+            ' The combo belongs to the form's thread: each change to it is posted there, in order.
+            Me.SQLCombo.BeginInvoke(New MethodInvoker(AddressOf Me.SQLCombo.Items.Clear))
+            Me.SQLCombo.BeginInvoke(New Action(Of Object)(AddressOf Me.SQLCombo.Items.Add), "(localhost)")
 
             rcvEP = New System.Net.IPEndPoint(System.Net.IPAddress.Any, 0)
 
             Do
                 Dim bin As Byte() = Me.Sock.Receive(rcvEP)
-                Dim idx As Integer = System.Array.BinarySearch(bin, CType(0, Byte))
+                Dim idx As Integer = System.Array.IndexOf(bin, CType(0, Byte))
 
                 Dim SQLName As String = System.Text.Encoding.Default.GetString(bin, idx + 1, bin.Length - idx - 1)
 
@@ -167,13 +169,13 @@ Partial Public Class frmLOGIN
                     End If
                     Inst = (InStr(Entry, "ServerName") <> 0) Or (InStr(Entry, "InstanceName") <> 0)
                     If Not SvrName = "" And InStr(Entry, "ServerName") <> 0 Then
-                        Me.SQLCombo.Items.Add(SvrName)
+                        Me.SQLCombo.BeginInvoke(New Action(Of Object)(AddressOf Me.SQLCombo.Items.Add), SvrName)
                         SvrName = "" : Sep = ""
                     End If
                 Next
 
                 If Not SvrName = "" Then
-                    Me.SQLCombo.Items.Add(SvrName)
+                    Me.SQLCombo.BeginInvoke(New Action(Of Object)(AddressOf Me.SQLCombo.Items.Add), SvrName)
                 End If
 
             Loop

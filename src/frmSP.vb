@@ -60,19 +60,24 @@ Public Class frmSP
         cnn = New SqlConnection
         adp = New SqlCommand
         cnn.ConnectionString = DB.ConnectionString("", 認証.none, "", "", cboDB.Text)
-        cnn.Open()
-        With adp
-            .CommandText = sql
-            .CommandType = CommandType.Text
-            .Connection = cnn
-            rd = .ExecuteReader
-        End With
+        Try
+            cnn.Open()
+            With adp
+                .CommandText = sql
+                .CommandType = CommandType.Text
+                .Connection = cnn
+                rd = .ExecuteReader
+            End With
 
-        While rd.Read
-            cboTABLE.Items.Add(GetDbNull(rd("name"), "", "", True))
-        End While
-        rd.Close()
-        cnn.Close()
+            While rd.Read
+                cboTABLE.Items.Add(GetDbNull(rd("name"), "", "", True))
+            End While
+            rd.Close()
+            cnn.Close()
+        Catch appError As Exception
+            MsgBox(appError.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, "接続エラー")
+            If cnn.State <> ConnectionState.Closed Then cnn.Close()
+        End Try
 
     End Sub
 
@@ -112,28 +117,35 @@ Public Class frmSP
         sql &= " from sysobjects o"
         sql &= " left join syscolumns c on c.id = o.id"
         sql &= " inner join systypes t on c.xtype = t.xusertype"
-        ' The chosen name goes in as a parameter; QUOTENAME brackets it so names with spaces or
-        ' dots still resolve. A procedure without parameters returns no rows, leaving the result
-        ' empty.
-        sql &= " where o.id = object_id(QUOTENAME(@sp)) and OBJECTPROPERTY(o.id, N'IsProcedure') = 1"
+        ' The chosen name goes in as a parameter and is matched as listed, whatever its owner, so
+        ' names with spaces or dots still match. A procedure without parameters returns no rows,
+        ' leaving the result empty.
+        sql &= " where o.name = @sp and OBJECTPROPERTY(o.id, N'IsProcedure') = 1"
         cnn = New SqlConnection
         adp = New SqlCommand
         cnn.ConnectionString = DB.ConnectionString("", 認証.none, "", "", cboDB.Text)
-        cnn.Open()
-        With adp
-            .CommandText = sql
-            .CommandType = CommandType.Text
-            .Connection = cnn
-            .Parameters.AddWithValue("@sp", cboTABLE.Text)
-            rd = .ExecuteReader
-        End With
+        Try
+            cnn.Open()
+            With adp
+                .CommandText = sql
+                .CommandType = CommandType.Text
+                .Connection = cnn
+                .Parameters.AddWithValue("@sp", cboTABLE.Text)
+                rd = .ExecuteReader
+            End With
 
-        While rd.Read
-            ' The template is filled once per parameter row, and each copy ends with CRLF.
-            wk &= 置換(txtFmt.Text, GetDbNull(rd("TBL"), "", "", True), GetDbNull(rd("FLD"), "", "", True), GetDbNull(rd("TYP"), "", "", True), GetDbNull(rd("FLDSIZE"), "", "", True)) & vbCrLf
-        End While
-        rd.Close()
-        cnn.Close()
+            While rd.Read
+                ' The template is filled once per parameter row, and each copy ends with CRLF.
+                wk &= 置換(txtFmt.Text, GetDbNull(rd("TBL"), "", "", True), GetDbNull(rd("FLD"), "", "", True), GetDbNull(rd("TYP"), "", "", True), GetDbNull(rd("FLDSIZE"), "", "", True)) & vbCrLf
+            End While
+            rd.Close()
+            cnn.Close()
+        Catch appError As Exception
+            MsgBox(appError.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, "接続エラー")
+            If cnn.State <> ConnectionState.Closed Then cnn.Close()
+            Me.Cursor = System.Windows.Forms.Cursors.Default
+            Exit Sub
+        End Try
 
         txtCopy.Text = wk
         ' True keeps the text on the clipboard after the program exits.

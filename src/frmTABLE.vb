@@ -69,20 +69,25 @@ Partial Public Class frmTABLE
         sqlCmd = New SqlCommand
         '
         sqlCn.ConnectionString = DB.ConnectionString("", データベース.認証.none, "", "", cboDB.Text)
-        sqlCn.Open()
-        '
-        With sqlCmd
-            .CommandText = strSQL
-            .CommandType = CommandType.Text
-            .Connection = sqlCn
-            rdr = sqlCmd.ExecuteReader()
-        End With
-        '
-        Do While rdr.Read()
-            cboTABLE.Items.Add(GetDbNull(rdr("name"), "", "", True))
-        Loop
-        rdr.Close()
-        sqlCn.Close()
+        Try
+            sqlCn.Open()
+            '
+            With sqlCmd
+                .CommandText = strSQL
+                .CommandType = CommandType.Text
+                .Connection = sqlCn
+                rdr = sqlCmd.ExecuteReader()
+            End With
+            '
+            Do While rdr.Read()
+                cboTABLE.Items.Add(GetDbNull(rdr("name"), "", "", True))
+            Loop
+            rdr.Close()
+            sqlCn.Close()
+        Catch appError As Exception
+            MsgBox(appError.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, "接続エラー")
+            If sqlCn.State <> ConnectionState.Closed Then sqlCn.Close()
+        End Try
     End Sub
 
     Private Sub btnFind_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFind.Click
@@ -119,32 +124,38 @@ Partial Public Class frmTABLE
         strSQL = strSQL & " from sysobjects o"
         strSQL = strSQL & " left join syscolumns c on c.id = o.id"
         strSQL = strSQL & " inner join systypes t on c.xtype = t.xusertype"
-        strSQL = strSQL & " where o.id = object_id(@TableName) and OBJECTPROPERTY(o.id, N'IsUserTable') = 1"
+        strSQL = strSQL & " where o.name = @TableName and OBJECTPROPERTY(o.id, N'IsUserTable') = 1"
         '
         sqlCn = New SqlConnection
         sqlCmd = New SqlCommand
         '
         sqlCn.ConnectionString = DB.ConnectionString("", データベース.認証.none, "", "", cboDB.Text)
-        sqlCn.Open()
-        '
-        With sqlCmd
-            .CommandText = strSQL
-            .CommandType = CommandType.Text
-            .Connection = sqlCn
-            ' The name is bracket-quoted, with any "]" doubled, so object_id resolves names
-            ' holding spaces, dots or brackets; passing it as a parameter keeps it out of the SQL
-            ' text.
-            .Parameters.AddWithValue("@TableName", "[" & cboTABLE.Text.Replace("]", "]]") & "]")
-            rdr = sqlCmd.ExecuteReader()
-        End With
-        '
-        Do While rdr.Read()
-            ' Each column of the table adds one line: the template filled with its table, field,
-            ' type and size.
-            strResult = strResult & 置換(txtFmt.Text, CStr(GetDbNull(rdr("TBL"), "", "", True)), CStr(GetDbNull(rdr("FLD"), "", "", True)), CStr(GetDbNull(rdr("TYP"), "", "", True)), CStr(GetDbNull(rdr("FLDSIZE"), "", "", True))) & vbCrLf
-        Loop
-        rdr.Close()
-        sqlCn.Close()
+        Try
+            sqlCn.Open()
+            '
+            With sqlCmd
+                .CommandText = strSQL
+                .CommandType = CommandType.Text
+                .Connection = sqlCn
+                ' The name is matched as listed, whatever its owner, so names holding spaces, dots or
+                ' brackets match too; passing it as a parameter keeps it out of the SQL text.
+                .Parameters.AddWithValue("@TableName", cboTABLE.Text)
+                rdr = sqlCmd.ExecuteReader()
+            End With
+            '
+            Do While rdr.Read()
+                ' Each column of the table adds one line: the template filled with its table, field,
+                ' type and size.
+                strResult = strResult & 置換(txtFmt.Text, CStr(GetDbNull(rdr("TBL"), "", "", True)), CStr(GetDbNull(rdr("FLD"), "", "", True)), CStr(GetDbNull(rdr("TYP"), "", "", True)), CStr(GetDbNull(rdr("FLDSIZE"), "", "", True))) & vbCrLf
+            Loop
+            rdr.Close()
+            sqlCn.Close()
+        Catch appError As Exception
+            MsgBox(appError.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, "接続エラー")
+            If sqlCn.State <> ConnectionState.Closed Then sqlCn.Close()
+            Cursor = Cursors.Default
+            Exit Sub
+        End Try
         '
         txtCopy.Text = strResult
         ' Passing True keeps the text on the clipboard after the tool closes.

@@ -68,21 +68,26 @@ Public Class frmVIEW
         Dim Rdr As SqlDataReader
 
         Cnnt.ConnectionString = [DB].ConnectionString("", データベース.認証.none, "", "", cboDB.Text)
-        Cnnt.Open()
+        Try
+            Cnnt.Open()
 
-        With Cmmnd
-            .CommandText = strSQL
-            .CommandType = CommandType.Text
-            .Connection = Cnnt
-            Rdr = .ExecuteReader
-        End With
+            With Cmmnd
+                .CommandText = strSQL
+                .CommandType = CommandType.Text
+                .Connection = Cnnt
+                Rdr = .ExecuteReader
+            End With
 
-        While Rdr.Read
-            cboTABLE.Items.Add(GetDbNull(Rdr("name"), "", "", True))
-        End While
+            While Rdr.Read
+                cboTABLE.Items.Add(GetDbNull(Rdr("name"), "", "", True))
+            End While
 
-        Rdr.Close()
-        Cnnt.Close()
+            Rdr.Close()
+            Cnnt.Close()
+        Catch appError As Exception
+            MsgBox(appError.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, "接続エラー")
+            If Cnnt.State <> ConnectionState.Closed Then Cnnt.Close()
+        End Try
 
         Exit Sub
     End Sub
@@ -117,34 +122,41 @@ Public Class frmVIEW
         strSQL &= " from sysobjects o"
         strSQL &= " left join syscolumns c on c.id = o.id"
         strSQL &= " inner join systypes t on c.xtype = t.xusertype"
-        ' QUOTENAME brackets the name so object_id resolves a view whose name has spaces or
-        ' symbols, and the IsView check keeps a same-named table out.
-        strSQL &= " where o.id = object_id(QUOTENAME(@VIEW)) and OBJECTPROPERTY(o.id, N'IsView') = 1"
+        ' The name is matched as listed, whatever its owner, even with spaces or symbols, and the
+        ' IsView check keeps a same-named table out.
+        strSQL &= " where o.name = @VIEW and OBJECTPROPERTY(o.id, N'IsView') = 1"
 
         Dim Cnnt As New SqlConnection
         Dim Cmmnd As New SqlCommand
         Dim Rdr As SqlDataReader
 
         Cnnt.ConnectionString = [DB].ConnectionString("", データベース.認証.none, "", "", cboDB.Text)
-        Cnnt.Open()
+        Try
+            Cnnt.Open()
 
-        With Cmmnd
-            .CommandText = strSQL
-            .CommandType = CommandType.Text
-            .Connection = Cnnt
-            ' Size 128 matches sysname, the length SQL Server allows for an object name.
-            .Parameters.Add("@VIEW", SqlDbType.NVarChar, 128).Value = Me.cboTABLE.Text
-            Rdr = .ExecuteReader
-        End With
+            With Cmmnd
+                .CommandText = strSQL
+                .CommandType = CommandType.Text
+                .Connection = Cnnt
+                ' Size 128 matches sysname, the length SQL Server allows for an object name.
+                .Parameters.Add("@VIEW", SqlDbType.NVarChar, 128).Value = Me.cboTABLE.Text
+                Rdr = .ExecuteReader
+            End With
 
-        While Rdr.Read
-            ' One filled copy of the template per view column, each ending with CRLF, including
-            ' the last.
-            strBFR &= 置換(txtFmt.Text, GetDbNull(Rdr("TBL"), "", "", True), GetDbNull(Rdr("FLD"), "", "", True), GetDbNull(Rdr("TYP"), "", "", True), GetDbNull(Rdr("FLDSIZE"), "", "", True)) & vbCrLf
-        End While
+            While Rdr.Read
+                ' One filled copy of the template per view column, each ending with CRLF, including
+                ' the last.
+                strBFR &= 置換(txtFmt.Text, GetDbNull(Rdr("TBL"), "", "", True), GetDbNull(Rdr("FLD"), "", "", True), GetDbNull(Rdr("TYP"), "", "", True), GetDbNull(Rdr("FLDSIZE"), "", "", True)) & vbCrLf
+            End While
 
-        Rdr.Close()
-        Cnnt.Close()
+            Rdr.Close()
+            Cnnt.Close()
+        Catch appError As Exception
+            MsgBox(appError.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, "接続エラー")
+            If Cnnt.State <> ConnectionState.Closed Then Cnnt.Close()
+            Me.Cursor = Cursors.Default
+            Exit Sub
+        End Try
 
         Me.txtCopy.Text = strBFR
         ' True keeps the text on the clipboard after the program exits.

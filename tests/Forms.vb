@@ -17,7 +17,6 @@ Public Module Forms
         SaveSetting("SQLTool", "接続", "SQLServer", "(localhost)")
         SaveSetting("SQLTool", "接続", "認証", "2")
         SaveSetting("SQLTool", "接続", "ユーザー", "sa")
-        SaveSetting("SQLTool", "接続", "パスワード", Password)
         Prepared = True
     End Sub
 

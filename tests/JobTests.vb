@@ -73,7 +73,8 @@ Public Class JobTests
         End Using
         Dim tab = vbTab
         Assert.Equal({"社員", $"フィールド名{tab}フィールドタイプ{tab}フィールドサイズ", $"ID{tab}int{tab}4", $"氏名{tab}nvarchar{tab}50", $"部署{tab}varchar{tab}20",
-                      "売上 [明細]", $"フィールド名{tab}フィールドタイプ{tab}フィールドサイズ", $"ID{tab}int{tab}4", $"金額{tab}money{tab}8"},
+                      "売上 [明細]", $"フィールド名{tab}フィールドタイプ{tab}フィールドサイズ", $"ID{tab}int{tab}4", $"金額{tab}money{tab}8",
+                      "住所", $"フィールド名{tab}フィールドタイプ{tab}フィールドサイズ", $"氏名{tab}nvarchar{tab}20", $"住所{tab}nvarchar{tab}100"},
                      IO.File.ReadAllLines(IO.Path.Combine(folder, "Document1.txt")))
         Assert.Equal("テスト", GetSetting("SQLTool", "接続", "最終デバイス"))
     End Sub

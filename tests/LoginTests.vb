@@ -11,6 +11,8 @@ Public Class LoginTests
 
     <Fact>
     Public Sub FindsTheServerBesideLocalhost()
+        ' As under a debugger: a control touched from another thread throws.
+        Control.CheckForIllegalCrossThreadCalls = True
         Using login = Shown()
             Forms.Pump(1500)
             Assert.Equal({"(localhost)", "localhost"}, login.cboSQLServer.Items.Cast(Of String).ToArray())
@@ -25,7 +27,8 @@ Public Class LoginTests
         End Using
         Assert.Equal("localhost", GetSetting("SQLTool", "接続", "SQLServer"))
         Assert.Equal("2", GetSetting("SQLTool", "接続", "認証"))
-        Assert.Equal(Forms.Password, GetSetting("SQLTool", "接続", "パスワード"))
+        Assert.NotEqual(Forms.Password, GetSetting("SQLTool", "接続", "パスワード"))
+        Assert.Equal(Forms.Password, New データベース().パスワード)
         Assert.Equal("localhost", DB.ServerName)
     End Sub
 

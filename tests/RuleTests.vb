@@ -27,6 +27,25 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub AnOfflineDatabaseShowsConnectionErrorAndTheFormStays()
+        Forms.LogIn()
+        SaveSetting("SQLTool", "接続", "最終デバイス", "テスト")
+        For Each form As Form In {New frmField, New frmTABLE, New frmSP, New frmVIEW, New frmDOC}
+            Using form
+                form.Show()
+                Dim cboDB = DirectCast(form.Controls("cboDB"), ComboBox)
+                Dim shown = Forms.Messages(Sub() cboDB.SelectedItem = "休止")
+                ' frmField lists nothing for a database; its 作成 is the first to connect.
+                If TypeOf form Is frmField Then shown.AddRange(Clicked(form))
+                Assert.StartsWith("接続エラー:Database '休止' cannot be opened because it is offline.", Assert.Single(shown))
+                Assert.Equal(Cursors.Default, form.Cursor)
+                Assert.True(form.Visible)
+            End Using
+        Next
+        Assert.Equal("テスト", GetSetting("SQLTool", "接続", "最終デバイス"))
+    End Sub
+
+    <Fact>
     Public Sub CreateWithoutATableSaysSo()
         Forms.LogIn()
         For Each form As Form In {New frmTABLE, New frmSP, New frmVIEW, New frmDOC}
@@ -40,9 +59,10 @@ Public Class RuleTests
     End Sub
 
     <Fact>
-    Public Sub NamesWithSpacesAndBracketsResolve()
+    Public Sub NamesWithSpacesBracketsOrAnotherOwnerResolve()
         Forms.LogIn()
-        For Each item In {({New frmTABLE, "売上 [明細]", "{TABLE}:{FIELD}", "売上 [明細]:ID|売上 [明細]:金額"}), ({New frmSP, "部署 一覧", "{SP}:{FIELD} {TYPE}{CHARSIZE()}", "部署 一覧:@部署名 nchar(10)"})}
+        For Each item In {({New frmTABLE, "売上 [明細]", "{TABLE}:{FIELD}", "売上 [明細]:ID|売上 [明細]:金額"}), ({New frmSP, "部署 一覧", "{SP}:{FIELD} {TYPE}{CHARSIZE()}", "部署 一覧:@部署名 nchar(10)"}),
+                          ({New frmTABLE, "住所", "{TABLE}:{FIELD}", "住所:氏名|住所:住所"}), ({New frmSP, "住所検索", "{SP}:{FIELD}", "住所検索:@住所"})}
             Using form As Form = item(0)
                 form.Show()
                 DirectCast(form.Controls("cboDB"), ComboBox).SelectedItem = "テスト"

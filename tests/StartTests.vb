@@ -30,6 +30,6 @@ Public Class StartTests
         End Using
         timer.Dispose()
         Assert.Equal({"frmLOGIN", "frmField", "frmTABLE", "frmSP", "frmVIEW", "frmDOC"}, opened)
-        Assert.Equal({GetSetting("SQLTool", "接続", "SQLServer"), GetSetting("SQLTool", "接続", "認証"), GetSetting("SQLTool", "接続", "ユーザー"), GetSetting("SQLTool", "接続", "パスワード")}, seen)
+        Assert.Equal({GetSetting("SQLTool", "接続", "SQLServer"), GetSetting("SQLTool", "接続", "認証"), GetSetting("SQLTool", "接続", "ユーザー"), Forms.Password}, seen)
     End Sub
 End Class

@@ -12,5 +12,11 @@ CREATE PROCEDURE 社員検索 @部署 varchar(20), @件数 int AS SELECT 1
 GO
 CREATE PROCEDURE [部署 一覧] (@部署名 nchar(10)) AS SELECT 1
 GO
-CREATE DATABASE 空
+CREATE TABLE 他人.住所 (氏名 nvarchar(20), 住所 nvarchar(100));
+GO
+CREATE PROCEDURE 他人.住所検索 @住所 nvarchar(100) AS SELECT 1
+GO
+CREATE DATABASE 休止
+GO
+ALTER DATABASE 休止 SET OFFLINE
 GO

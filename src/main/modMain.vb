@@ -130,7 +130,12 @@ Public Class データベース
         ServerName = GetSetting("SQLTool", "接続", "SQLServer", "(localhost)")
         認証方法 = CInt(GetSetting("SQLTool", "接続", "認証", CStr(認証.none)))
         ユーザー = GetSetting("SQLTool", "接続", "ユーザー", "sa")
-        パスワード = GetSetting("SQLTool", "接続", "パスワード", "")
+        ' The password is saved encrypted by frmLOGIN; none saved, or one that does not decrypt, gives "".
+        Try
+            パスワード = Text.Encoding.UTF8.GetString(Security.Cryptography.ProtectedData.Unprotect(Convert.FromBase64String(GetSetting("SQLTool", "接続", "パスワード", "")), Nothing, Security.Cryptography.DataProtectionScope.CurrentUser))
+        Catch
+            パスワード = ""
+        End Try
         フィールド検索 = GetSetting("SQLTool", "接続", "フィールド検索", "")
         テーブル検索 = GetSetting("SQLTool", "接続", "テーブル検索", "")
         ストアード検索 = GetSetting("SQLTool", "接続", "ストアード検索", "")

@@ -16,6 +16,9 @@ Public Class Database
 
     Public ReadOnly Name As String
     Public ReadOnly Connection As SqliteConnection
+    Public Offline As Boolean
+    ' Objects whose owner is not dbo, by name.
+    Public ReadOnly Owners As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
     Private ReadOnly Ids As New Dictionary(Of String, Long)(StringComparer.OrdinalIgnoreCase)
     Private ReadOnly Kinds As New Dictionary(Of Long, String)
     Private ReadOnly Procedures As New Dictionary(Of String, List(Of String()))(StringComparer.OrdinalIgnoreCase)
@@ -138,9 +141,14 @@ Public Class Database
         Return DBNull.Value
     End Function
 
+    ' As for sa: a name without its owner finds only an object that dbo owns.
     Private Function ObjectId(objectName As String) As Object
         Dim id As Long
-        If objectName IsNot Nothing AndAlso Ids.TryGetValue(Unquote(LastPart(objectName)), id) AndAlso Kinds.ContainsKey(id) Then Return id
+        If objectName Is Nothing Then Return DBNull.Value
+        Dim parts = Regex.Matches(objectName.Trim(), "\[(?:[^\]]|\]\])*\]|[^.]+")
+        Dim name = Unquote(parts.Last().Value)
+        Dim owner = If(parts.Count > 1, Unquote(parts(parts.Count - 2).Value), "dbo")
+        If Ids.TryGetValue(name, id) AndAlso Kinds.ContainsKey(id) AndAlso owner.Equals(If(Owners.GetValueOrDefault(name), "dbo"), StringComparison.OrdinalIgnoreCase) Then Return id
         Return DBNull.Value
     End Function
 
