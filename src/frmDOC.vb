@@ -168,13 +168,12 @@ Public Class frmDOC
         Catch appError As Exception
             MsgBox(appError.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, "接続エラー")
             If objCon.State <> ConnectionState.Closed Then objCon.Close()
-            lblName.Visible = False
-            ProgressBar.Visible = False
             Me.Cursor = Cursors.Default
             Exit Sub
+        Finally
+            lblName.Visible = False
+            ProgressBar.Visible = False
         End Try
-        lblName.Visible = False
-        ProgressBar.Visible = False
 
         objWord.Visible = True
         Call SaveSetting("SQLTool", "接続", "最終デバイス", CStr(cboDB.SelectedItem))

@@ -77,7 +77,7 @@ Public Class Database
 
     ' Keeps a procedure's parameters, read from its header; its body is not run.
     Public Sub AddProcedure(procedureName As String, header As String)
-        Procedures(Unquote(LastPart(procedureName))) = Regex.Matches(header, "(@\w+)\s+(?:AS\s+)?(\w+\s*(?:\([^)]*\))?)", RegexOptions.IgnoreCase).
+        Procedures(Parts(procedureName).Last()) = Regex.Matches(header, "(@\w+)\s+(?:AS\s+)?(\w+\s*(?:\([^)]*\))?)", RegexOptions.IgnoreCase).
             Select(Function(m) New String() {m.Groups(1).Value, m.Groups(2).Value}).ToList()
         Refresh()
     End Sub
@@ -145,16 +145,16 @@ Public Class Database
     Private Function ObjectId(objectName As String) As Object
         Dim id As Long
         If objectName Is Nothing Then Return DBNull.Value
-        Dim parts = Regex.Matches(objectName.Trim(), "\[(?:[^\]]|\]\])*\]|[^.]+")
-        Dim name = Unquote(parts.Last().Value)
-        Dim owner = If(parts.Count > 1, Unquote(parts(parts.Count - 2).Value), "dbo")
+        Dim names = Parts(objectName)
+        Dim name = names.Last()
+        Dim owner = If(names.Length > 1, names(names.Length - 2), "dbo")
         If Ids.TryGetValue(name, id) AndAlso Kinds.ContainsKey(id) AndAlso owner.Equals(If(Owners.GetValueOrDefault(name), "dbo"), StringComparison.OrdinalIgnoreCase) Then Return id
         Return DBNull.Value
     End Function
 
-    ' The last part of a name such as dbo.[a.b], brackets kept.
-    Public Shared Function LastPart(objectName As String) As String
-        Return Regex.Matches(objectName.Trim(), "\[(?:[^\]]|\]\])*\]|[^.]+").Last().Value
+    ' The parts of a name such as dbo.[a.b], without their brackets.
+    Public Shared Function Parts(objectName As String) As String()
+        Return Regex.Matches(objectName.Trim(), "\[(?:[^\]]|\]\])*\]|[^.]+").Select(Function(m) Unquote(m.Value)).ToArray()
     End Function
 
     Public Shared Function Unquote(part As String) As String
