@@ -21,7 +21,7 @@ Public Module modMain
             If TypeOf objData Is String And blnTrim Then
                 GetDbNull = Trim(CStr(objData))
             Else
-                GetDbNull = (objData)
+                GetDbNull = objData
             End If
         Else
             GetDbNull = Format(objData, strFMT)
@@ -100,11 +100,7 @@ Public Class データベース
             inユーザー = ユーザー
             inパスワード = パスワード
         Else
-            inSQLServer = inSQLServer
             inSQLServer = IIf(inSQLServer = "(localhost)", "localhost", inSQLServer)
-            in認証方法 = in認証方法
-            inユーザー = inユーザー
-            inパスワード = inパスワード
         End If
         ' 認証.none gives an empty string. A stored value outside the enum matches no Case and
         ' returns Nothing.
