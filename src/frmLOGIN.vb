@@ -29,14 +29,14 @@ Partial Public Class frmLOGIN
 
         Dim myDB As New main.データベース
         Dim oConn As sql.SqlConnection = New sql.SqlConnection, oCmd As New sql.SqlCommand
-        Dim 認証 As Integer = 0
+        Dim 認証 As Integer = データベース.認証.none
 
         With Me
             Select Case True
                 Case .optWIN認証.Checked
-                    認証 = 1
+                    認証 = データベース.認証.windows認証
                 Case .optSQL認証.Checked
-                    認証 = 2
+                    認証 = データベース.認証.SQL認証
             End Select
 
             oConn.ConnectionString = myDB.ConnectionString(.cboSQLServer.Text, 認証, .txtユーザー.Text, .txtパスワード.Text, "master")
@@ -103,9 +103,9 @@ Partial Public Class frmLOGIN
         With DB
             Me.cboSQLServer.Text = .ServerName
             Select Case .認証方法
-                Case 1
+                Case データベース.認証.windows認証
                     Me.optWIN認証.Checked = True
-                Case 2
+                Case データベース.認証.SQL認証
                     Me.optSQL認証.Checked = True
             End Select
             Me.txtユーザー.Text = .ユーザー
