@@ -85,9 +85,9 @@ Partial Public Class frmLOGIN
 
         Dim UDP As New UDPReader
 
-        Dim ary1(0) As Byte
-        ary1(0) = 2
-        Me.Sock.Send(ary1, 1, GetSetting("SQLTool", "接続", "サーバー検索先", System.Net.IPAddress.Broadcast.ToString), 1434)
+        Dim Query(0) As Byte
+        Query(0) = 2
+        Me.Sock.Send(Query, 1, GetSetting("SQLTool", "接続", "サーバー検索先", System.Net.IPAddress.Broadcast.ToString), 1434)
 
         With UDP
             .SQLCombo = Me.cboSQLServer

@@ -11,7 +11,7 @@ Public Class frmSP
 
     Private Sub frmSP_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim sql As String
-        Dim adp As SqlCommand
+        Dim cmd As SqlCommand
         Dim cnn As SqlConnection
         Dim rd As SqlDataReader
 
@@ -20,10 +20,10 @@ Public Class frmSP
         sql &= " from sysdatabases"
         sql &= " order by name"
         cnn = New SqlConnection
-        adp = New SqlCommand
+        cmd = New SqlCommand
         cnn.ConnectionString = DB.ConnectionString("", 認証.none, "", "", "master")
         cnn.Open()
-        With adp
+        With cmd
             .CommandText = sql
             .CommandType = CommandType.Text
             .Connection = cnn
@@ -46,7 +46,7 @@ Public Class frmSP
 
     Private Sub cboDB_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboDB.SelectedIndexChanged
         Dim sql As String
-        Dim adp As SqlCommand
+        Dim cmd As SqlCommand
         Dim cnn As SqlConnection
         Dim rd As SqlDataReader
 
@@ -58,11 +58,11 @@ Public Class frmSP
         sql &= " from sysobjects o"
         sql &= " where OBJECTPROPERTY(o.id, N'IsProcedure') = 1"
         cnn = New SqlConnection
-        adp = New SqlCommand
+        cmd = New SqlCommand
         cnn.ConnectionString = DB.ConnectionString("", 認証.none, "", "", cboDB.Text)
         Try
             cnn.Open()
-            With adp
+            With cmd
                 .CommandText = sql
                 .CommandType = CommandType.Text
                 .Connection = cnn
@@ -100,7 +100,7 @@ Public Class frmSP
 
         Dim wk As String
         Dim sql As String
-        Dim adp As SqlCommand
+        Dim cmd As SqlCommand
         Dim cnn As SqlConnection
         Dim rd As SqlDataReader
 
@@ -122,11 +122,11 @@ Public Class frmSP
         ' leaving the result empty.
         sql &= " where o.name = @sp and OBJECTPROPERTY(o.id, N'IsProcedure') = 1"
         cnn = New SqlConnection
-        adp = New SqlCommand
+        cmd = New SqlCommand
         cnn.ConnectionString = DB.ConnectionString("", 認証.none, "", "", cboDB.Text)
         Try
             cnn.Open()
-            With adp
+            With cmd
                 .CommandText = sql
                 .CommandType = CommandType.Text
                 .Connection = cnn
