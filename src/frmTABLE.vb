@@ -146,7 +146,7 @@ Partial Public Class frmTABLE
             Do While rdr.Read()
                 ' Each column of the table adds one line: the template filled with its table, field,
                 ' type and size.
-                strResult = strResult & 置換(txtFmt.Text, CStr(GetDbNull(rdr("TBL"), "", "", True)), CStr(GetDbNull(rdr("FLD"), "", "", True)), CStr(GetDbNull(rdr("TYP"), "", "", True)), CStr(GetDbNull(rdr("FLDSIZE"), "", "", True))) & vbCrLf
+                strResult = strResult & 置換(txtFmt.Text, GetDbNull(rdr("TBL"), "", "", True), GetDbNull(rdr("FLD"), "", "", True), GetDbNull(rdr("TYP"), "", "", True), GetDbNull(rdr("FLDSIZE"), "", "", True)) & vbCrLf
             Loop
             rdr.Close()
             sqlCn.Close()

@@ -29,7 +29,7 @@ Public Class frmVIEW
 
         ' sysdatabases is read from master; each view list then connects to the chosen database
         ' itself.
-        Cnnt.ConnectionString = [DB].ConnectionString("", データベース.認証.none, "", "", "master")
+        Cnnt.ConnectionString = DB.ConnectionString("", データベース.認証.none, "", "", "master")
         Cnnt.Open()
 
         With Cmmnd
@@ -67,7 +67,7 @@ Public Class frmVIEW
         Dim Cmmnd As New SqlCommand
         Dim Rdr As SqlDataReader
 
-        Cnnt.ConnectionString = [DB].ConnectionString("", データベース.認証.none, "", "", cboDB.Text)
+        Cnnt.ConnectionString = DB.ConnectionString("", データベース.認証.none, "", "", cboDB.Text)
         Try
             Cnnt.Open()
 
@@ -88,8 +88,6 @@ Public Class frmVIEW
             MsgBox(appError.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, "接続エラー")
             If Cnnt.State <> ConnectionState.Closed Then Cnnt.Close()
         End Try
-
-        Exit Sub
     End Sub
 
     Private Sub btnFind_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFind.Click
@@ -130,7 +128,7 @@ Public Class frmVIEW
         Dim Cmmnd As New SqlCommand
         Dim Rdr As SqlDataReader
 
-        Cnnt.ConnectionString = [DB].ConnectionString("", データベース.認証.none, "", "", cboDB.Text)
+        Cnnt.ConnectionString = DB.ConnectionString("", データベース.認証.none, "", "", cboDB.Text)
         Try
             Cnnt.Open()
 
@@ -162,7 +160,7 @@ Public Class frmVIEW
         ' True keeps the text on the clipboard after the program exits.
         Clipboard.SetDataObject(strBFR, True)
 
-        [DB].ビュー検索 = Me.txtFmt.Text
+        DB.ビュー検索 = Me.txtFmt.Text
 
         ' Both settings are saved only after the query succeeded, so the next Load restores this
         ' template and database.
