@@ -17,8 +17,6 @@ Public Class Database
     Public ReadOnly Name As String
     Public ReadOnly Connection As SqliteConnection
     Public Offline As Boolean
-    ' Objects whose owner is not dbo, by name.
-    Public ReadOnly Owners As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
     Private ReadOnly Ids As New Dictionary(Of String, Long)(StringComparer.OrdinalIgnoreCase)
     Private ReadOnly Kinds As New Dictionary(Of Long, String)
     Private ReadOnly Procedures As New Dictionary(Of String, List(Of String()))(StringComparer.OrdinalIgnoreCase)
@@ -29,8 +27,6 @@ Public Class Database
         Connection = New SqliteConnection(New SqliteConnectionStringBuilder With {.DataSource = Uri(name)}.ToString())
         Connection.Open()
         Connection.CreateFunction("OBJECTPROPERTY", Function(id As Object, prop As String) ObjectProperty(id, prop))
-        Connection.CreateFunction("object_id", Function(objectName As String) ObjectId(objectName))
-        Connection.CreateFunction("QUOTENAME", Function(text As String) "[" & text.Replace("]", "]]") & "]")
         ' Keyed as SQL Server keys them, so a join reads columns in their order.
         Run("create table sysobjects (id int primary key, name nvarchar(128) collate nocase, xtype char(2));" &
             "create table syscolumns (id int, name nvarchar(128) collate nocase, xtype int, length int, colid int, primary key (id, colid));" &
@@ -72,12 +68,12 @@ Public Class Database
 
     ' Makes another database's tables reachable as [name].table from this one.
     Public Sub Attach(other As Database)
-        If Attached.Add(other.Name) Then Run("attach database @p0 as [" & other.Name.Replace("]", "]]") & "]", Uri(other.Name))
+        If Attached.Add(other.Name) Then Run("attach database @p0 as " & Quote(other.Name), Uri(other.Name))
     End Sub
 
     ' Keeps a procedure's parameters, read from its header; its body is not run.
     Public Sub AddProcedure(procedureName As String, header As String)
-        Procedures(Parts(procedureName).Last()) = Regex.Matches(header, "(@\w+)\s+(?:AS\s+)?(\w+\s*(?:\([^)]*\))?)", RegexOptions.IgnoreCase).
+        Procedures(Unquote(procedureName)) = Regex.Matches(header, "(@\w+)\s+(?:AS\s+)?(\w+\s*(?:\([^)]*\))?)", RegexOptions.IgnoreCase).
             Select(Function(m) New String() {m.Groups(1).Value, m.Groups(2).Value}).ToList()
         Refresh()
     End Sub
@@ -141,20 +137,8 @@ Public Class Database
         Return DBNull.Value
     End Function
 
-    ' As for sa: a name without its owner finds only an object that dbo owns.
-    Private Function ObjectId(objectName As String) As Object
-        Dim id As Long
-        If objectName Is Nothing Then Return DBNull.Value
-        Dim names = Parts(objectName)
-        Dim name = names.Last()
-        Dim owner = If(names.Length > 1, names(names.Length - 2), "dbo")
-        If Ids.TryGetValue(name, id) AndAlso Kinds.ContainsKey(id) AndAlso owner.Equals(If(Owners.GetValueOrDefault(name), "dbo"), StringComparison.OrdinalIgnoreCase) Then Return id
-        Return DBNull.Value
-    End Function
-
-    ' The parts of a name such as dbo.[a.b], without their brackets.
-    Public Shared Function Parts(objectName As String) As String()
-        Return Regex.Matches(objectName.Trim(), "\[(?:[^\]]|\]\])*\]|[^.]+").Select(Function(m) Unquote(m.Value)).ToArray()
+    Public Shared Function Quote(name As String) As String
+        Return "[" & name.Replace("]", "]]") & "]"
     End Function
 
     Public Shared Function Unquote(part As String) As String
